@@ -348,7 +348,7 @@ Partial Public Class F_CrageDicom
         Newobj.AddElement(New DicomElement(8, 112, "LO", "AccToCrete"))
         Newobj.AddElement(New DicomElement(8, 128, "LO", 施設名r))
         Newobj.AddElement(New DicomElement(8, 144, "PN", ""))
-        Newobj.AddElement(New DicomElement(8, 4144, "LO", ""))
+        Newobj.AddElement(New DicomElement(8, 4144, "LO", 検査記述r))
         ' Passed as bytes already holding the two encodings built above. They must agree with the
         ' character set written to (0008,0005).
         Newobj.AddElement(New DicomElement(16, 16, "PN", SetStripname2))

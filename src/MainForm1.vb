@@ -494,7 +494,7 @@ Public Class MainForm1
         If Ag = "00010101" Then
             年齢 = ""
         Else
-            年齢 = Nenrei(birdate1) & "Y"
+            年齢 = 変換関係.Nenrei(birdate1) & "Y"
         End If
 
 
@@ -505,6 +505,8 @@ Public Class MainForm1
         Pu_FrmSraps.検査時刻p = Stime1
         Pu_FrmSraps.検査装置p = 装置名
         Pu_FrmSraps.施設名p = 施設名
+        Pu_FrmSraps.検査番号p = Me.検査番号.Text
+        Pu_FrmSraps.検査記述p = 検査記1
         Pu_FrmSraps.PNAMEp = pname.Text
         Pu_FrmSraps.PKNAMEp = 漢字氏名.Text
         Pu_FrmSraps.PIDp = ID1

@@ -1,5 +1,7 @@
 Public Class 変換関係
 
+    Private Const ESC As String = Chr(27)
+
     '============================================================================
     ' 関数名      : subMakePName
     ' 機能        : 漢字氏名を漢字(ふりがな)=かな(ローマ字)の形に変換
@@ -207,12 +209,12 @@ Public Class 変換関係
         y = Year(d1)
         ' Month*100+Day packs the date as MMDD, e.g. 12/20 becomes 1220, so one integer comparison
         ' tells whether the birthday has come this year.
-        kd = Month(d1) * 100 + Day(d1)
+        kd = Month(d1) * 100 + Microsoft.VisualBasic.Day(d1)
 
         '現在の日付を求める
         d1 = Now
         ny = Year(d1)
-        nd = Month(d1) * 100 + Day(d1)
+        nd = Month(d1) * 100 + Microsoft.VisualBasic.Day(d1)
 
         '今年のNenrei 
         '   生年月日が空白おか、コンバートできない場合、エラーとする
@@ -267,12 +269,12 @@ Nenrei_Err:
         '生年月日から、Nenreiを求める
         d1 = vs
         ys = Year(d1)
-        kds = Month(d1) * 100 + Day(d1)
+        kds = Month(d1) * 100 + Microsoft.VisualBasic.Day(d1)
 
         'Endの日付を求める
         d1 = ve
         ny = Year(d1)
-        nd = Month(d1) * 100 + Day(d1)
+        nd = Month(d1) * 100 + Microsoft.VisualBasic.Day(d1)
 
         '今年のNenrei 
         '   生年月日が空白おか、コンバートできない場合、エラーとする

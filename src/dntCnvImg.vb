@@ -102,6 +102,55 @@ Public Class dntCnvImg
     End Function
 
     '------------------------------------------------------------------------
+    ' 画像のピクセルデータを RGB の順に取得します。
+    '------------------------------------------------------------------------
+    Public Function ConvGetData(ByRef param_pbyte_DatBuf() As Byte) As Long
+        If m_PicBox Is Nothing Then
+            Return RC_NG_DONTOPEN
+        End If
+        If param_pbyte_DatBuf Is Nothing OrElse param_pbyte_DatBuf.LongLength < m_PicX * m_PicY * 3 Then
+            Return RC_NG_ERRBUFSIZE
+        End If
+        If Interlocked.CompareExchange(m_Flag_RunThread, 1, 0) <> 0 Then
+            Return RC_NG_ERRDONECONV
+        End If
+
+        Try
+            Try
+                m_PicBoxLockRect = New Rectangle(0, 0, CInt(m_PicX), CInt(m_PicY))
+                m_PicBoxLockBitmapData = m_PicBox.LockBits(m_PicBoxLockRect, ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb)
+            Catch ex As System.Exception
+                Return RC_NG_ERRSRCLOCK
+            End Try
+
+            ' The rows are shared out among m_ThreadCount workers, each writing its own rows.
+            Dim infos(m_ThreadCount - 1) As P_INFO_CONVTREAD
+            Dim rows As Long = (m_PicY + m_ThreadCount - 1) \ m_ThreadCount
+            For i As Integer = 0 To m_ThreadCount - 1
+                infos(i).p_ConvThread = New ConvThread(infos(i), m_PicX - 1, m_PicBoxLockBitmapData.Stride, _
+                                                       i * rows, Math.Min((i + 1) * rows, m_PicY) - 1, param_pbyte_DatBuf, 0)
+                infos(i).p_Thread = New Thread(AddressOf infos(i).p_ConvThread.FuncThread_Conv)
+                infos(i).p_Thread.IsBackground = True
+                infos(i).p_Thread.Start()
+            Next
+
+            ConvGetData = RC_OK
+            Dim deadline As Integer = Environment.TickCount + DEF_CONV_THREAD_TIMEOUT
+            For i As Integer = 0 To m_ThreadCount - 1
+                infos(i).p_ReturnBool = infos(i).p_Thread.Join(Math.Max(0, deadline - Environment.TickCount))
+                If Not infos(i).p_ReturnBool Then
+                    infos(i).p_Thread.Abort()
+                    infos(i).p_Thread.Join()
+                    ConvGetData = RC_NG_ERRCONVTIMEOUT
+                End If
+            Next
+            m_PicBox.UnlockBits(m_PicBoxLockBitmapData)
+        Finally
+            Interlocked.Exchange(m_Flag_RunThread, 0)
+        End Try
+    End Function
+
+    '------------------------------------------------------------------------
     ' 変換スレッドクラス
     '------------------------------------------------------------------------
     Private Class ConvThread
