@@ -170,11 +170,7 @@ Namespace dcmNET
         End Function
 
         Private Shared Function AETitle(ByVal title As String) As Byte()
-            Return Encoding.ASCII.GetBytes(Left16(If(title, "")).PadRight(16))
-        End Function
-
-        Private Shared Function Left16(ByVal s As String) As String
-            Return If(s.Length > 16, s.Substring(0, 16), s)
+            Return Encoding.ASCII.GetBytes(If(title, "").PadRight(16).Substring(0, 16))
         End Function
 
         Private Shared Sub WriteItem(ByVal ms As MemoryStream, ByVal type As Byte, ByVal content As Byte())
