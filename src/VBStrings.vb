@@ -14,9 +14,10 @@ Public Class VBStrings
 
     ''' <summary>The bytes from the 1-based byte position start, length bytes long, as text.</summary>
     Public Shared Function MidB(ByVal str As String, ByVal start As Integer, ByVal length As Integer) As String
-        Dim bytes As Byte() = AnsiEncoding().GetBytes(If(str, ""))
+        Dim ansi As System.Text.Encoding = AnsiEncoding()
+        Dim bytes As Byte() = ansi.GetBytes(If(str, ""))
         Dim count As Integer = Math.Max(0, Math.Min(length, bytes.Length - start + 1))
-        Return AnsiEncoding().GetString(bytes, start - 1, count)
+        Return ansi.GetString(bytes, start - 1, count)
     End Function
 
 End Class
