@@ -118,6 +118,13 @@ Namespace dcmNET
             Next
         End Sub
 
+        Friend Shared Function NumberBytes(ByVal value As Long, ByVal size As Integer, ByVal big As Boolean) As Byte()
+            Using ms As New MemoryStream
+                WriteNumber(ms, value, size, big)
+                Return ms.ToArray()
+            End Using
+        End Function
+
         Friend Shared Function ReadNumber(ByVal data As Byte(), ByVal pos As Integer, ByVal size As Integer, ByVal big As Boolean) As Long
             Dim value As Long = 0
             For i As Integer = 0 To size - 1
@@ -182,10 +189,7 @@ Namespace dcmNET.Data
             If TypeOf Value Is Byte() Then
                 bytes = DirectCast(Value, Byte())
             ElseIf size > 0 Then
-                Using ms As New MemoryStream
-                    DicomSet.WriteNumber(ms, Convert.ToInt64(Value, CultureInfo.InvariantCulture), size, big)
-                    bytes = ms.ToArray()
-                End Using
+                bytes = DicomSet.NumberBytes(Convert.ToInt64(Value, CultureInfo.InvariantCulture), size, big)
             Else
                 Dim s As String
                 If TypeOf Value Is String() Then

@@ -179,11 +179,8 @@ Namespace dcmNET
             ms.Write(content, 0, content.Length)
         End Sub
 
-        Friend Shared Function BigEndian(ByVal value As Integer, ByVal size As Integer) As Byte()
-            Using ms As New MemoryStream
-                DicomSet.WriteNumber(ms, value, size, True)
-                Return ms.ToArray()
-            End Using
+        Private Shared Function BigEndian(ByVal value As Integer, ByVal size As Integer) As Byte()
+            Return DicomSet.NumberBytes(value, size, True)
         End Function
     End Class
 
