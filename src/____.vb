@@ -507,7 +507,7 @@ Nenrei_Err:
             ' split below depend on.
             ctt = Asc(Mid(Iin, i, 1))
             i = i + 1
-            If ctt >= &HFA5CS Then ctt = &H8145S
+            If ctt < 0 And ctt >= &HFA5CS Then ctt = &H8145S
             If ctt >= 0 And ctt <= 255 Then
                 CvStr = Chr(ctt)
             Else
@@ -569,7 +569,7 @@ Nenrei_Err:
         Dim jkn As String
         Dim jjj As String
 
-        If IsDBNull(w1) Or Len(w1) < 1 Then
+        If IsDBNull(w1) OrElse Len(w1) < 1 Then
             Sjis2Jis = ""
             Exit Function
         End If
@@ -645,7 +645,7 @@ Nenrei_Err:
         Dim sjn As String
         Dim k As Integer
 
-        If IsDBNull(w1) Or Len(w1) < 1 Then
+        If IsDBNull(w1) OrElse Len(w1) < 1 Then
             Jis2Sjis = ""
             Exit Function
         End If
@@ -667,7 +667,7 @@ Nenrei_Err:
             Else
                 ' For JIS &H3021, ii = 48 is even, so i = Int(47/2)+113 = 136 and j = 33+126 =
                 ' 159, giving &H889F.
-                If ii < 94 Then
+                If ii <= 94 Then
                     i = Int((ii - 1) / 2) + 113
                 Else
                     i = Int((ii - 1) / 2) + 177

@@ -64,7 +64,14 @@ Public Class ConversionTests
         Assert.Equal("東", 変換関係.CvSJis("El"))
         Assert.Equal("El", 変換関係.Sjis2Jis("東"))
         Assert.Equal("東", 変換関係.Jis2Sjis("El"))
+        ' Single-byte characters pass through CvJis beside a kanji.
+        Assert.Equal("A0!", 変換関係.CvJis("A亜"))
+        ' 沺 (9F9F) is in JIS row &H5E: 5E21.
+        Assert.Equal("^!", 変換関係.Sjis2Jis("沺"))
+        Assert.Equal("沺", 変換関係.Jis2Sjis("^!"))
         Assert.Equal("", 変換関係.CvJis(DBNull.Value))
+        Assert.Equal("", 変換関係.Sjis2Jis(DBNull.Value))
+        Assert.Equal("", 変換関係.Jis2Sjis(DBNull.Value))
         Assert.Equal("", 変換関係.Sjis2Jis(""))
     End Sub
 
