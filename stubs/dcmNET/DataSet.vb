@@ -58,6 +58,15 @@ Namespace dcmNET
         End Function
 
         ''' <summary>
+        ''' The elements behind their group length element (gggg,0000), as command sets and the file
+        ''' meta information carry them.
+        ''' </summary>
+        Friend Function EncodeWithGroupLength(ByVal group As Integer, ByVal transferSyntax As String) As Byte()
+            AddElement(New DicomElement(group, 0, "UL", Encode(transferSyntax).Length))
+            Return Encode(transferSyntax)
+        End Function
+
+        ''' <summary>
         ''' Reads a data set in the given transfer syntax. Values keep their encoded bytes. In
         ''' implicit VR an element takes the VR that keys gives the same tag, else UN.
         ''' </summary>
@@ -228,13 +237,10 @@ Namespace dcmNET.Data
             meta.AddElement(New DicomElement(2, &H10, "UI", TransferSyntaxUID))
             meta.AddElement(New DicomElement(2, &H12, "UI", StaticProperties.IMPLEMENTATION_CLASS))
             meta.AddElement(New DicomElement(2, &H13, "SH", StaticProperties.IMPLEMENTATION_VERSION))
-            Dim metaBytes As Byte() = meta.Encode(DicomDictionary.EXPLICIT_LITTLE)
-            Dim groupLength As New DicomSet
-            groupLength.AddElement(New DicomElement(2, 0, "UL", metaBytes.Length))
             Using fs As New FileStream(path, FileMode.Create, FileAccess.Write)
                 fs.Write(New Byte(127) {}, 0, 128)
                 fs.Write(Encoding.ASCII.GetBytes("DICM"), 0, 4)
-                For Each part As Byte() In {groupLength.Encode(DicomDictionary.EXPLICIT_LITTLE), metaBytes, m_DataSet.Encode(TransferSyntaxUID)}
+                For Each part As Byte() In {meta.EncodeWithGroupLength(2, DicomDictionary.EXPLICIT_LITTLE), m_DataSet.Encode(TransferSyntaxUID)}
                     fs.Write(part, 0, part.Length)
                 Next
             End Using

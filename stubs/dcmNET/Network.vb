@@ -276,14 +276,7 @@ Namespace dcmNET
         End Sub
 
         Private Sub WriteCommand(ByVal command As DicomSet)
-            Dim body As Byte() = command.Encode(DicomDictionary.IMPLICIT_LITTLE)
-            Dim groupLength As New DicomSet
-            groupLength.AddElement(New DicomElement(0, 0, "UL", body.Length))
-            Dim head As Byte() = groupLength.Encode(DicomDictionary.IMPLICIT_LITTLE)
-            Dim message As Byte() = New Byte(head.Length + body.Length - 1) {}
-            head.CopyTo(message, 0)
-            body.CopyTo(message, head.Length)
-            m_Associate.WriteMessage(PresContextID, True, message)
+            m_Associate.WriteMessage(PresContextID, True, command.EncodeWithGroupLength(0, DicomDictionary.IMPLICIT_LITTLE))
         End Sub
 
         Private Shared Function CommandNumber(ByVal command As DicomSet, ByVal element As Integer) As Integer
