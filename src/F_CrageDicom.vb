@@ -29,7 +29,8 @@ Partial Public Class F_CrageDicom
     Dim SaveName2r As String
     Dim 検査番号r As String
     ''' <summary>
-    ''' Starts at 1 and is decremented once Creating_dicom finishes both writes.
+    ''' Starts at 1 and is decremented once Creating_dicom finishes both writes or gives up on an
+    ''' unreadable source.
     ''' </summary>
     Public m_Flag_Running As Integer = 1
 
@@ -291,6 +292,11 @@ Partial Public Class F_CrageDicom
         Loop While reConerror < 3
 
         cnvimg.ConvClose()
+        ' After three failed reads nothing is written and the source stays.
+        If RetCode <> cnvimg.RC_OK Then
+            System.Threading.Interlocked.Add(m_Flag_Running, -1)
+            Exit Sub
+        End If
 
         '==============================================================
 

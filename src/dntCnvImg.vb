@@ -29,15 +29,15 @@ Public Class dntCnvImg
     Private Const DEF_CONV_THREAD_TIMEOUT As Integer = 60000
 
     ''' <summary>
-    ''' The image and its lock data are Shared, so one image at a time is open across all instances,
-    ''' and the row workers read the lock data without holding a reference to an instance.
+    ''' The image, its size and its lock data are Shared, so one image at a time is open across all
+    ''' instances, and the row workers read the lock data without holding a reference to an instance.
     ''' </summary>
     Private Shared m_PicBox As Bitmap = Nothing
-    Private m_PicX As Long
-    Private m_PicY As Long
+    Private Shared m_PicX As Long
+    Private Shared m_PicY As Long
     Private Shared m_PicBoxLockRect As Rectangle = Nothing
     Private Shared m_PicBoxLockBitmapData As BitmapData
-    Private m_ThreadCount As Integer
+    Private Shared m_ThreadCount As Integer
     Private Shared m_Flag_RunThread As Integer = 0
 
     '------------------------------------------------------------------------

@@ -223,16 +223,16 @@ Public Class dntMwmScu
             m_pInfoMaster.m_A_Associate = New A_Associate(m_pInfoMaster.m_TcpClient, m_pInfoAssociate.m_Calling_AE_Title, m_pInfoAssociate.m_Called_AE_Title, m_pInfoAssociate.m_PresCtxHash, Nothing)
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoMaster.m_A_Associate.WriteRQ()
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
-                Interlocked.Exchange(m_pInfoAssociate.m_ReturnCode, -1031)
+                Interlocked.Exchange(m_pInfoAssociate.m_ReturnCode, -1032)
                 Exit Try
             End If
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoMaster.m_A_Associate.ReadRPS()
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
-                Interlocked.Exchange(m_pInfoAssociate.m_ReturnCode, -1032)
+                Interlocked.Exchange(m_pInfoAssociate.m_ReturnCode, -1033)
                 Exit Try
             End If
         Catch ex As Exception
@@ -253,14 +253,14 @@ Public Class dntMwmScu
             m_pInfoRelease.m_A_Release = New A_Release(m_pInfoMaster.m_A_Associate)
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoRelease.m_A_Release.WriteRQ()
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
                 Interlocked.Exchange(m_pInfoRelease.m_ReturnCode, -1042)
                 Exit Try
             End If
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoRelease.m_A_Release.ReadRPS()
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
                 Interlocked.Exchange(m_pInfoRelease.m_ReturnCode, -1043)
                 Exit Try
@@ -284,7 +284,7 @@ Public Class dntMwmScu
             m_pInfoAbort.m_A_Abort = New A_Abort(m_pInfoMaster.m_A_Associate)
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoAbort.m_A_Abort.WriteRQ()
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
                 Interlocked.Exchange(m_pInfoAbort.m_ReturnCode, -1052)
                 Exit Try
@@ -315,9 +315,9 @@ Public Class dntMwmScu
             m_pInfoFind.m_C_Find.PresContextID = m_pInfoMaster.m_A_Associate.GetPresentationContextID("1.2.840.10008.5.1.4.31")
             Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
             m_pInfoFind.m_C_Find.WriteRQ(m_pInfoFind.m_FindDicomset)
-            If StaticProperties.VERBOSE Then
+            If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                 'スレッド処理が何事もなくEnd
-                Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1031)
+                Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1062)
                 Exit Try
             End If
             Interlocked.Exchange(m_pInfoFind.m_pFlag_Loop, 0)
@@ -346,9 +346,9 @@ Public Class dntMwmScu
                 ' stays in range. The closing response also lands in the slot after the last
                 ' match.
                 m_pInfoFind.m_FindRspDicomsets(m_pInfoFind.m_FindDicomsetNum) = m_pInfoFind.m_C_Find.ReadRPS()
-                If StaticProperties.VERBOSE Then
+                If Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                     'スレッド処理が何事もなくEnd
-                    Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1032)
+                    Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1063)
                     Exit Try
                 End If
                 ' A Nothing response ends the search normally and returns the count so far.
@@ -373,8 +373,8 @@ Public Class dntMwmScu
                         m_pInfoFind.m_FindDicomsetsCount += 1
                     End If
                     m_pInfoFind.m_FindDicomsetsAllCount += 1
-                    ' On reaching the limit, a cancel request is sent and reading stops. Responses
-                    ' still on the wire are not read here.
+                    ' On reaching the limit, a cancel request is sent and matching stops. The
+                    ' responses still on the wire are read below.
                     If m_pInfoFind.m_FindDicomsetsCount >= m_pInfoFind.m_FindDicomsetsMaxCount Then
                         'Aburtするので、m_FindDicomsetsCountは 有効...
                         m_pInfoFind.m_C_Find.WriteCancelRQ()
@@ -389,10 +389,17 @@ Public Class dntMwmScu
                 '本来なら すべて使い切った時に（Abortの結果としての）CancelすべきRSPは きっと戻ってくるはず...
                 m_pInfoFind.m_C_Find.WriteCancelRQ()
             End If
+            ' After a cancel request, the responses up to the final one are read and dropped, so
+            ' that the next Find does not take them as its own.
+            If Interlocked.Add(m_pInfoFind.m_pFlag_Loop, 0) = 0 And Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) = 0 Then
+                Do
+                    m_pInfoFind.m_C_Find.ReadRPS()
+                Loop While m_pInfoFind.m_C_Find.Status = &HFF00 Or m_pInfoFind.m_C_Find.Status = &HFF01
+            End If
         Catch ex As Exception
             'スレッド処理がexで終了
             m_Active_LastCatchMessage = ex.Message
-            Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1030)
+            Interlocked.Exchange(m_pInfoFind.m_ReturnCode, -1060)
             Interlocked.Exchange(m_pInfoFind.m_pFlag_Thread_ChildRunning, 0)
         End Try
         'スレッドルーチンの通常派生出口
@@ -422,7 +429,8 @@ Public Class dntMwmScu
                     m_pInfoMaster.m_TcpClient.Connect(Remote_IP_Address, Service_Port)
                 Catch ex As Exception
                     m_Active_LastCatchMessage = ex.Message
-                    ' The client is dropped on failure so that TcpOpen can be called again.
+                    ' The client is closed and dropped on failure, so TcpOpen can be called again.
+                    m_pInfoMaster.m_TcpClient.Close()
                     m_pInfoMaster.m_TcpClient = Nothing
                     TcpOpen = RC_NG_TCPCONNECT
                 End Try
@@ -441,7 +449,7 @@ Public Class dntMwmScu
             Thread.Sleep(25)
         End While
         If m_pInfoMaster.m_TcpClient Is Nothing Then
-        ElseIf m_pInfoMaster.m_TcpClient.Connected Then
+        Else
             Try
                 m_pInfoMaster.m_TcpClient.Close()
             Catch ex As Exception
@@ -470,9 +478,7 @@ Public Class dntMwmScu
                 Else
                     Try
                         m_pInfoAssociate.m_Called_AE_Title = Called_AE_Title
-                        ' The calling AE title comes from StaticProperties.AET, not from
-                        ' Calling_AE_Title.
-                        m_pInfoAssociate.m_Calling_AE_Title = StaticProperties.AET
+                        m_pInfoAssociate.m_Calling_AE_Title = Calling_AE_Title
                         m_pInfoAssociate.m_PresCtxHash.Clear()
                         m_pInfoAssociate.m_PresCtxHash("1.2.840.10008.5.1.4.31") = PresTransferCtx
                         If Enable_Verification Then
@@ -538,6 +544,10 @@ Public Class dntMwmScu
                         End If
                         AssociateOpen = RC_NG_ASSOCIATE
                     End Try
+                    ' A failed association is dropped, so that AssociateOpen can be tried again.
+                    If AssociateOpen <> RC_OK Then
+                        m_pInfoMaster.m_A_Associate = Nothing
+                    End If
                 End If
             Else
                 AssociateOpen = RC_NG_TCPNOCONNECTED
@@ -726,9 +736,7 @@ Public Class dntMwmScu
                            Interlocked.Add(m_pInfoMaster.m_pFlag_CriticalTimeout, 0) <> 0 Then
                             m_pInfoMaster.m_hThread_Find.Abort()
                             m_pInfoMaster.m_hThread_Find = Nothing
-                            ' A timed-out Find returns RC_NG_ASSOCIATE_CRITICAL, the same code as
-                            ' a timed-out AssociateOpen.
-                            Find = RC_NG_ASSOCIATE_CRITICAL
+                            Find = RC_NG_FIND_CRITICAL
                             Exit Try
                         Else
                             m_pInfoMaster.m_hThread_Find.Join(100)

@@ -248,8 +248,7 @@ Namespace dcmNET
         End Sub
 
         ''' <summary>
-        ''' Reads the next C-FIND-RSP to this request: its identifier, or Nothing when it has none.
-        ''' Responses to an earlier request, as after a cancel, are passed over.
+        ''' Reads the next C-FIND-RSP: its identifier, or Nothing when it has none.
         ''' </summary>
         Public Function ReadRPS() As DicomSet
             Do
@@ -258,7 +257,7 @@ Namespace dcmNET
                 If Not isCommand Then Throw New IOException("Data set received where a command was expected")
                 Dim identifier As Byte() = Nothing
                 If CommandNumber(command, &H800) <> &H101 Then identifier = m_Associate.ReadMessage(isCommand)
-                If CommandNumber(command, &H100) = &H8020 AndAlso CommandNumber(command, &H120) = m_MessageID Then
+                If CommandNumber(command, &H100) = &H8020 Then
                     Status = CommandNumber(command, &H900)
                     If identifier Is Nothing Then Return Nothing
                     Return DicomSet.Decode(identifier, m_Associate.TransferSyntax(PresContextID), m_Keys)

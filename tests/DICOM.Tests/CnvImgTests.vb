@@ -54,6 +54,9 @@ Public Class CnvImgTests
         Dim image As String = SaveImage(2, 2)
         Assert.Equal(m_Conv.RC_OK, m_Conv.ConvOpen(image))
         Assert.Equal(m_Conv.RC_NG_DONEOPEN, New dntCnvImg().ConvOpen(image))
+        Dim width, height As Long
+        Assert.Equal(m_Conv.RC_OK, New dntCnvImg().ConvGetSize(width, height))
+        Assert.Equal({2L, 2L}, {width, height})
 
         Dim tooSmall(2 * 2 * 3 - 2) As Byte
         Assert.Equal(m_Conv.RC_NG_ERRBUFSIZE, m_Conv.ConvGetData(tooSmall))

@@ -108,6 +108,7 @@ Public Class ProgramTests
             image.Save(Path.Combine(capture, "a.JPG"), Imaging.ImageFormat.Jpeg)
         End Using
         File.WriteAllText(Path.Combine(capture, "note.txt"), "")
+        File.WriteAllText(Path.Combine(capture, "c.jpg"), "not an image")
         Key(m_Form.PID, "p001", ChrW(13))
         Key(m_Form.pname, "ﾔﾏﾀﾞ ﾀﾛｳ", "ｳ"c)
         m_Form.漢字氏名.Text = "山田　太郎"
@@ -122,7 +123,9 @@ Public Class ProgramTests
 
         Assert.Equal({"変換終了しました"}, AnswerMessageBoxes(AddressOf m_Form.変換Bt.PerformClick))
 
-        Assert.Equal({"note.txt"}, Directory.GetFiles(capture).Select(AddressOf Path.GetFileName))
+        ' An image that cannot be read stays, and no file is made for it.
+        Assert.Equal({"c.jpg", "note.txt"}, Directory.GetFiles(capture).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        Assert.False(File.Exists(Path.Combine(m_Dir, "C:\ixrilix\GW_DicomData\c_3.DCM")))
         Dim jpeg As String = Path.Combine(m_Dir, "C:\ixrilix\GW_DicomData\a_1.DCM")
         Dim bmp As String = Path.Combine(m_Dir, "C:\ixrilix\GW_DicomData\b_2.DCM")
         Assert.True(File.Exists(jpeg))

@@ -53,6 +53,7 @@ Public Class WorklistTests
         StaticProperties.AET = "velmerel"
         StaticProperties.IMPLEMENTATION_CLASS = "1.2.392.200243.200.1.999999999"
         StaticProperties.IMPLEMENTATION_VERSION = "VelmeRel_VER_1.0"
+        StaticProperties.VERBOSE = False
     End Sub
 
     Private Shared Function Keys(ByVal patientID As String) As DicomSet
@@ -64,7 +65,7 @@ Public Class WorklistTests
     End Function
 
     Private Shared Function Connected(ByVal server As WorklistServer) As dntMwmScu
-        Dim scu As New dntMwmScu With {.Service_Port = server.Port, .Called_AE_Title = WorklistServer.AETitle}
+        Dim scu As New dntMwmScu With {.Service_Port = server.Port, .Called_AE_Title = WorklistServer.AETitle, .Calling_AE_Title = "GATEWAY"}
         Assert.Equal(scu.RC_OK, scu.TcpOpen())
         Assert.Equal(scu.RC_OK, scu.AssociateOpen())
         Return scu
@@ -81,6 +82,7 @@ Public Class WorklistTests
 
     <Fact>
     Public Sub Query_ByPatientIdAndEveryEntry()
+        StaticProperties.VERBOSE = True
         Dim scu As dntMwmScu = Connected(m_Server)
         Dim results(9) As DicomSet
         Assert.Equal(1L, scu.Find(Keys("P002"), results, 10))
@@ -92,6 +94,7 @@ Public Class WorklistTests
         scu.AssociateClose()
         scu.TcpClose()
         Assert.Contains("Association Release", File.ReadAllText(m_Server.Log))
+        Assert.Contains(":GATEWAY -> WLTEST", File.ReadAllText(m_Server.Log))
     End Sub
 
     <Fact>
@@ -145,6 +148,7 @@ Public Class WorklistTests
         Assert.Equal(scu.RC_NG_ASSOCIATENOCONNECTED, scu.Find(Keys("")))
         scu.Called_AE_Title = "UNKNOWN"
         Assert.Equal(scu.RC_NG_ASSOCIATE, scu.AssociateOpen())
+        Assert.Equal(scu.RC_NG_ASSOCIATENOCONNECTED, scu.Find(Keys("")))
         scu.TcpClose()
 
         scu.Called_AE_Title = WorklistServer.AETitle
