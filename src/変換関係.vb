@@ -303,16 +303,12 @@ Nenrei_Err:
     '   備考        :   
     '----------------------------------------------------------------------------
     Public Shared Function N2K(ByRef Mvl) As Object
-        Dim N2Mvl
         ' A non-null value is returned as it is, not turned into a string.
-        N2Mvl = IIf(IsDBNull(Mvl), "", Mvl)
-        N2K = N2Mvl
+        N2K = IIf(IsDBNull(Mvl), "", Mvl)
     End Function
     Public Shared Function N2昭和(ByRef Mvl) As Object
-        Dim N2Mvl
         ' DBNull becomes the literal "昭和"; any other value passes through unchanged.
-        N2Mvl = IIf(IsDBNull(Mvl), "昭和", Mvl)
-        N2昭和 = N2Mvl
+        N2昭和 = IIf(IsDBNull(Mvl), "昭和", Mvl)
     End Function
     '----------------------------------------------------------------------------
     '   機能        :   Nullから 変数への変換(K)
@@ -323,11 +319,9 @@ Nenrei_Err:
     '   備考        :   
     '----------------------------------------------------------------------------
     Public Shared Function N21(ByRef Mvl) As Double
-        Dim N2Mvl As Double
         ' DBNull becomes 1. Any other value is converted to Double on assignment, and one that
         ' cannot be converted throws, as nothing here catches it.
-        N2Mvl = IIf(IsDBNull(Mvl), 1, Mvl)
-        N21 = N2Mvl
+        N21 = IIf(IsDBNull(Mvl), 1, Mvl)
     End Function
     '----------------------------------------------------------------------------
     '   機能        :   16進数から10進数へ変換
@@ -365,24 +359,24 @@ Nenrei_Err:
     '----------------------------------------------------------------------------
     Public Shared Function Dec2Hex(ByRef Iin As Integer, ByRef Sl As Short) As String
         Dim bc As String = ""
-        Dim Hex2Dec As Integer
+        Dim Digit As Integer
         Dim Moji2 As Integer
         Dim saigo As Short
 
         saigo = 0
         bc = ""
         Moji2 = Iin
-        Hex2Dec = 16
+        Digit = 16
         Do While saigo = 0
-            Hex2Dec = Moji2 Mod 16
+            Digit = Moji2 Mod 16
             If Len(bc) > 0 Then
-                bc = Trim(Hex(Hex2Dec)) & bc
+                bc = Trim(Hex(Digit)) & bc
             Else
-                bc = Trim(Hex(Hex2Dec))
+                bc = Trim(Hex(Digit))
             End If
             ' Subtracting the digit first leaves an exact multiple of 16, so the division assigned
             ' to an Integer has no fraction to round. Input 0 gives "0".
-            Moji2 = Moji2 - Hex2Dec
+            Moji2 = Moji2 - Digit
             If Moji2 <= 0 Then
                 saigo = 1
             Else
@@ -738,22 +732,22 @@ Nenrei_Err:
     Private Shared Function Dec2Hex1(ByRef Iin As Integer, ByRef Sl As Short) As String
         ' Same steps as Dec2Hex; CvJis uses this copy.
         Dim bc As String = ""
-        Dim Hex2Dec As Integer
+        Dim Digit As Integer
         Dim Moji2 As Integer
         Dim saigo As Short
 
         saigo = 0
         bc = ""
         Moji2 = Iin
-        Hex2Dec = 16
+        Digit = 16
         Do While saigo = 0
-            Hex2Dec = Moji2 Mod 16
+            Digit = Moji2 Mod 16
             If Len(bc) > 0 Then
-                bc = Trim(Hex(Hex2Dec)) & bc
+                bc = Trim(Hex(Digit)) & bc
             Else
-                bc = Trim(Hex(Hex2Dec))
+                bc = Trim(Hex(Digit))
             End If
-            Moji2 = Moji2 - Hex2Dec
+            Moji2 = Moji2 - Digit
             If Moji2 <= 0 Then
                 saigo = 1
             Else
