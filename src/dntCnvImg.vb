@@ -90,13 +90,13 @@ Public Class dntCnvImg
     ' 画像のサイズを取得します。
     '------------------------------------------------------------------------
     Public Function ConvGetSize(ByRef param_plong_Width As Long, _
-                                ByRef param_plong_Heighth As Long) As Long
+                                ByRef param_plong_Height As Long) As Long
         If m_PicBox Is Nothing Then
             Return RC_NG_DONTOPEN
         End If
 
         param_plong_Width = m_PicX
-        param_plong_Heighth = m_PicY
+        param_plong_Height = m_PicY
 
         Return RC_OK
     End Function
@@ -124,7 +124,7 @@ Public Class dntCnvImg
             End Try
 
             ' The rows are shared out among m_ThreadCount workers, each writing its own rows.
-            Dim infos(m_ThreadCount - 1) As P_INFO_CONVTREAD
+            Dim infos(m_ThreadCount - 1) As P_INFO_CONVTHREAD
             Dim rows As Long = (m_PicY + m_ThreadCount - 1) \ m_ThreadCount
             For i As Integer = 0 To m_ThreadCount - 1
                 infos(i).p_ConvThread = New ConvThread(infos(i), m_PicX - 1, m_PicBoxLockBitmapData.Stride, _
@@ -154,7 +154,7 @@ Public Class dntCnvImg
     ' 変換スレッドクラス
     '------------------------------------------------------------------------
     Private Class ConvThread
-        Private m_info As P_INFO_CONVTREAD
+        Private m_info As P_INFO_CONVTHREAD
         Private m_SubPicBox As Bitmap = Nothing
 
         Public m_PicXMax As Long
@@ -167,7 +167,7 @@ Public Class dntCnvImg
         '------------------------------------------------------------------------
         ' 変換スレッドクラスのコンストラクタ
         '------------------------------------------------------------------------
-        Public Sub New(ByRef param_info As P_INFO_CONVTREAD, ByVal param_PicXMax As Long, _
+        Public Sub New(ByRef param_info As P_INFO_CONVTHREAD, ByVal param_PicXMax As Long, _
                        ByVal param_PicStride As Long, ByVal param_PicYMin As Long, ByVal param_PicYMax As Long, _
                        ByRef param_DatBuf() As Byte, ByVal param_DatBufBase As Long)
             m_info = param_info
@@ -215,7 +215,7 @@ Public Class dntCnvImg
     '------------------------------------------------------------------------
     ' 変換スレッド管理情報
     '------------------------------------------------------------------------
-    Private Structure P_INFO_CONVTREAD
+    Private Structure P_INFO_CONVTHREAD
         Public p_ConvThread As ConvThread
         Public p_Thread As System.Threading.Thread
         Public p_ReturnCode As Long

@@ -5,7 +5,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' All session state below is Shared, so every instance drives one connection, one association and
-''' one search. Each public call takes a gate (m_pFlag_Commamd_Running) first, so only one command
+''' one search. Each public call takes a gate (m_pFlag_Command_Running) first, so only one command
 ''' runs at a time.
 ''' </summary>
 Public Class dntMwmScu
@@ -91,7 +91,7 @@ Public Class dntMwmScu
         Public m_hThread_Release As Thread      'Release用のスレッド
         Public m_hThread_Abort As Thread        'Aburt用のスレッド
         Public m_hThread_Find As Thread         'Find用のスレッド
-        Public m_pFlag_Commamd_Running As Integer   'コマンド実行中フラグ
+        Public m_pFlag_Command_Running As Integer   'コマンド実行中フラグ
         Public m_pFlag_CriticalTimeout As Integer   'クリティカルタイムアウト後
         Public m_Val_Critical_Timeout As Integer
         Public m_Val_Critical_Timeout_Count As Integer
@@ -159,7 +159,7 @@ Public Class dntMwmScu
         m_pInfoMaster = Nothing
         m_pInfoMaster.m_TcpClient = Nothing
         m_pInfoMaster.m_A_Associate = Nothing
-        Interlocked.Exchange(m_pInfoMaster.m_pFlag_Commamd_Running, 0)
+        Interlocked.Exchange(m_pInfoMaster.m_pFlag_Command_Running, 0)
         Interlocked.Exchange(m_pInfoMaster.m_pFlag_CriticalTimeout, 0)
         Interlocked.Exchange(m_pInfoMaster.m_Val_Critical_Timeout, 60000)
         Interlocked.Exchange(m_pInfoMaster.m_Val_Critical_Timeout_Count, 0)
@@ -383,7 +383,7 @@ Public Class dntMwmScu
                     End If
                 End If
             End While
-            If Interlocked.Add(m_pInfoFind.m_pFlag_Loop, 0) = 0 And Interlocked.Add(m_pInfoFind.m_pFlag_Cancel, 0) = 0 = False Then
+            If Interlocked.Add(m_pInfoFind.m_pFlag_Loop, 0) = 0 And Interlocked.Add(m_pInfoFind.m_pFlag_Cancel, 0) <> 0 Then
                 'Aburtする場合には、Abortする前にCancelを送らなくてはならないことから...
                 '全ての受信応答DCMセットを使い切った場合以外には、CancelすべきRSPは きっと戻ってくるはず...
                 '本来なら すべて使い切った時に（Abortの結果としての）CancelすべきRSPは きっと戻ってくるはず...
@@ -411,7 +411,7 @@ Public Class dntMwmScu
     Public Function TcpOpen() As Long
         ' Only the caller whose increment makes the gate 1 owns it. Every other caller gets
         ' RC_NG_DONECOMMANDED. The gate is decremented at the end on both paths.
-        If Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, 1) = 1 Then
+        If Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, 1) = 1 Then
             TcpOpen = RC_OK
             If m_pInfoMaster.m_TcpClient IsNot Nothing Then
                 TcpOpen = RC_NG_TCPCONNECTED
@@ -438,18 +438,17 @@ Public Class dntMwmScu
         Else
             TcpOpen = RC_NG_DONECOMMANDED
         End If
-        Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
     End Function
 
     Public Sub TcpClose()
         ' Closing calls do not fail on a busy gate. They undo their increment, sleep 25 ms and
         ' retry until the running command finishes.
-        While Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, 1) <> 1
-            Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        While Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, 1) <> 1
+            Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
             Thread.Sleep(25)
         End While
-        If m_pInfoMaster.m_TcpClient Is Nothing Then
-        Else
+        If m_pInfoMaster.m_TcpClient IsNot Nothing Then
             Try
                 m_pInfoMaster.m_TcpClient.Close()
             Catch ex As Exception
@@ -460,11 +459,11 @@ Public Class dntMwmScu
         ' is sent from here.
         m_pInfoMaster.m_A_Associate = Nothing
         m_pInfoMaster.m_TcpClient = Nothing
-        Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
     End Sub
 
     Public Function AssociateOpen() As Long
-        If Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, 1) = 1 Then
+        If Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, 1) = 1 Then
             AssociateOpen = RC_OK
             Dim tickCount0Prev, tickCount0Curr, ctimrval As Integer
             ' The three transfer syntaxes offered are implicit VR little endian, explicit VR
@@ -555,12 +554,12 @@ Public Class dntMwmScu
         Else
             AssociateOpen = RC_NG_DONECOMMANDED
         End If
-        Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
     End Function
 
     Public Sub AssociateClose(Optional AbortFlag As Boolean = False)
-        While Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, 1) <> 1
-            Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        While Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, 1) <> 1
+            Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
             Thread.Sleep(25)
         End While
         ' Without a connection or an association, nothing is sent, but the protocol objects below
@@ -654,7 +653,7 @@ Public Class dntMwmScu
         m_pInfoAbort.m_A_Abort = Nothing
         m_pInfoRelease.m_A_Release = Nothing
         m_pInfoMaster.m_A_Associate = Nothing
-        Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
     End Sub
 
     Public Function Find(ByVal FindDicomSet As DicomSet, _
@@ -662,7 +661,7 @@ Public Class dntMwmScu
                          Optional ByVal LimitCount As Integer = 1, _
                          Optional ByVal OffsetCount As Integer = 0) As Long
         'Findを実行し、得られたDicomsetを引数として返す
-        If Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, 1) = 1 Then
+        If Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, 1) = 1 Then
             Find = RC_OK   'コマンドチェック
             If FindDicomSet Is Nothing Then
                 Find = RC_NG_FIND_PARAM_KEYNULL
@@ -760,7 +759,7 @@ Public Class dntMwmScu
         ' Runs on every path, including rejected calls, so the next Find always builds a new
         ' C_Find.
         m_pInfoFind.m_C_Find = Nothing
-        Interlocked.Add(m_pInfoMaster.m_pFlag_Commamd_Running, -1)
+        Interlocked.Add(m_pInfoMaster.m_pFlag_Command_Running, -1)
     End Function
 
     ''' <summary>
