@@ -241,12 +241,12 @@ Partial Public Class F_CrageDicom
         Dim SetStripname3() As Byte
         Const DefCharEncodeJIS As String = "iso-2022-jp"
 
-        Dim fdr2 As System.Text.Encoding
+        Dim utf16 As System.Text.Encoding
 
-        fdr2 = System.Text.Encoding.GetEncoding("utf-16")
+        utf16 = System.Text.Encoding.GetEncoding("utf-16")
 
-        Dim Sobj2 As Object = System.Text.Encoding.GetEncoding("shift_jis")
-        Dim Sobj As Object = System.Text.Encoding.GetEncoding(DefCharEncodeJIS)
+        Dim shiftJis As System.Text.Encoding = System.Text.Encoding.GetEncoding("shift_jis")
+        Dim iso2022jp As System.Text.Encoding = System.Text.Encoding.GetEncoding(DefCharEncodeJIS)
 
         '=読み込み
         Dim cnvimg As dntCnvImg
@@ -254,12 +254,10 @@ Partial Public Class F_CrageDicom
         Dim RetCode As Long
         Dim BytePixel_End As Long
 
-        Dim StrModality As String = "AccGW_VER_1.0"
-        Dim StrInstanceAE As String = "AccGW"
         cnvimg = New dntCnvImg
         Dim reConerror As Integer = 0
-        Dim ConvWidth As Integer = Nothing
-        Dim ConvHeight As Integer = Nothing
+        Dim ConvWidth As Integer
+        Dim ConvHeight As Integer
 
         ' Up to three read attempts, one second apart. A successful read sets the counter to 3, so
         ' the increment below ends the loop at once.
@@ -300,8 +298,8 @@ Partial Public Class F_CrageDicom
 
         '==============================================================
 
-        Dim BPAN As Byte() = fdr2.GetBytes(Replace(Trim(PNAMEr) & "=", " ", "^"))
-        SetStripname = System.Text.Encoding.Convert(fdr2, Sobj2, BPAN)
+        Dim BPAN As Byte() = utf16.GetBytes(Replace(Trim(PNAMEr) & "=", " ", "^"))
+        SetStripname = System.Text.Encoding.Convert(utf16, shiftJis, BPAN)
         Dim BPAK As Byte()
         ' A Nothing PKNAMEr also compares equal to "" here.
         If PKNAMEr = "" Then
@@ -315,8 +313,8 @@ Partial Public Class F_CrageDicom
         Else
             ' Full-width spaces become "^", and this group is encoded as ISO-2022-JP. It is
             ' appended straight after the "=" to form alphabetic=ideographic.
-            BPAK = fdr2.GetBytes(Replace(Trim(PKNAMEr), "　", "^"))
-            SetStripname3 = System.Text.Encoding.Convert(fdr2, Sobj, BPAK)
+            BPAK = utf16.GetBytes(Replace(Trim(PKNAMEr), "　", "^"))
+            SetStripname3 = System.Text.Encoding.Convert(utf16, iso2022jp, BPAK)
             Dim names As Integer
             Dim i0 As Integer
             names = SetStripname.Length + SetStripname3.Length
@@ -389,8 +387,7 @@ Partial Public Class F_CrageDicom
         Newobj.AddElement(New DicomElement(40, 4176, "DS", "127."))
         Newobj.AddElement(New DicomElement(40, 4177, "DS", "255."))
 
-        Dim objI2 As New DicomElement(32736, 16, "OB", BytePixel)
-        Newobj.AddElement(objI2)
+        Newobj.AddElement(New DicomElement(32736, 16, "OB", BytePixel))
         My.Application.DoEvents()
         Dim newdcm As New DicomFile(Newobj)
         ' Explicit VR Little Endian.
