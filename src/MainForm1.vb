@@ -235,13 +235,11 @@ Public Class MainForm1
 
         ' Both folders are created before the browsers navigate to them at the end of Load.
         If System.IO.Directory.Exists(BMPpath) = False Then
-            Dim di As System.IO.DirectoryInfo
-            di = System.IO.Directory.CreateDirectory(BMPpath)
+            System.IO.Directory.CreateDirectory(BMPpath)
         End If
 
         If System.IO.Directory.Exists(dicompath) = False Then
-            Dim di As System.IO.DirectoryInfo
-            di = System.IO.Directory.CreateDirectory(dicompath)
+            System.IO.Directory.CreateDirectory(dicompath)
         End If
 
         webmode = 1
@@ -263,7 +261,6 @@ Public Class MainForm1
         StaticProperties.IMPLEMENTATION_CLASS = osi & "." & ソフト種別 & "." & ソフト枝番 & "." & ソフトシリアル
 
         StaticProperties.AET = "velmerel"
-        ' 64 * 1024 = 65536.
         StaticProperties.MAXIMUN_LENGTH = 64 * 1024
 
 
@@ -376,7 +373,6 @@ Public Class MainForm1
     ''' </summary>
     Private Function プロパティセット(ByVal orgfile As String) As Boolean
 
-        ' 60000 ms × 10 = 600000 ms.
         Const TimeOut As Integer = 60000 * 10 '１０分
         Dim 検査日付 As Date
         Dim 検査時刻値 As Date
@@ -384,13 +380,9 @@ Public Class MainForm1
         Dim REQ_ST As Integer
         Dim REQ_ET As Integer
 
-        Dim msgStr As String
         Dim 年齢 As String
-        Dim DicomSet1 = New DicomSet
 
         Dim Pu_FrmSraps As F_CrageDicom = New F_CrageDicom  ''新規 フォーム作成
-
-        Dim dntCnvImg1 As dntCnvImg = Nothing
 
         Me.BringToFront()
         Pu_FrmSraps.Text = orgfile
@@ -400,36 +392,21 @@ Public Class MainForm1
         Dim REQ_TTH As Threading.Thread = New Threading.Thread(AddressOf Pu_FrmSraps.Creating_dicom)
         Dim CreatingCompleted As Boolean
 
-        Dim TmpAE As String
-        Dim TmpImp As String
-        Dim TmpCls As String
         Dim ID1 As String
-        Dim PKNAME1 As String
-        Dim PNAME1 As String
         Dim PSEX1 As String
         Dim birdate1 = New Date
-        Dim 装置名1 As String
         Dim 検査記1 As String
-        Dim Stud_UID1 As String
         Dim Seri_UID As String
         Dim SDate1 As String
         Dim Stime1 As String
-        Dim ImageNo1 As String
 
-        TmpCls = osi & "." & ソフト種別 & "." & ソフト枝番 & "." & ソフトシリアル     '1.2.392.200243.200.1.999999999   ver.1系
-        TmpImp = "VelmeRel_VER_1.0"
-        TmpAE = "VelmeRel"
         ID1 = Me.PID.Text   ''患者ＩＤ
-        PNAME1 = Me.pname.Text
-        PKNAME1 = Me.漢字氏名.Text
         PSEX1 = Me.性別.Text
         If IsDate(Me.生年月日.Text) Then
             birdate1 = Me.生年月日.Text
         End If
 
-        装置名1 = 装置名
         検査記1 = Me.検査記述.Text
-        Stud_UID1 = pubStudy_UID
         Seri_UID = pubSeries_UID
         ' The UID is empty after F1 or Clear until a key is pressed in PID or pname. The instance
         ' UID is the series UID plus "." plus the image number, e.g. series "X.1" and image 3 give
@@ -462,8 +439,6 @@ Public Class MainForm1
             検査日付 = Now
             検査時刻値 = Now
         Else
-            Dim Sa As String
-            Sa = 検査日.Value
             ' Error trapping covers only these two reads and is switched off again before the date
             ' and time are formatted.
             On Error GoTo L0
@@ -479,12 +454,6 @@ Public Class MainForm1
         SDate1 = 検査日付.ToString("yyyyMMdd")
         ' HH gives 24-hour time, e.g. 14:05:09 becomes 140509.
         Stime1 = 検査時刻値.ToString("HHmmss")
-        'イメージ番号を記憶
-        ImageNo1 = pubimageNo
-
-
-        dntCnvImg1 = New dntCnvImg
-
 
 
         Dim Ag = birdate1.ToString("yyyyMMdd")
@@ -498,7 +467,6 @@ Public Class MainForm1
         End If
 
 
-        DicomSet1 = New DicomSet()
         Pu_FrmSraps.文字セットp = 文字セット
         Pu_FrmSraps.SOPIns_UIDp = pubSOPIns_UID
         Pu_FrmSraps.検査日p = SDate1
@@ -522,7 +490,7 @@ Public Class MainForm1
         CreatingCompleted = False
 
 
-        REQ_ttH.Start()
+        REQ_TTH.Start()
         REQ_ST = Environment.TickCount
         REQ_ET = REQ_ST
         '-------------------------------------------------------------------
@@ -540,10 +508,10 @@ Public Class MainForm1
 
         ' After the flag drops, the worker gets 50 ms more to exit. A thread still running then,
         ' including after a timeout, is aborted.
-        CreatingCompleted = REQ_ttH.Join(50)
+        CreatingCompleted = REQ_TTH.Join(50)
 
         If CreatingCompleted = False Then
-            REQ_ttH.Abort()
+            REQ_TTH.Abort()
         End If
 
         ' The worker form is disposed after each file, whether the thread finished or was aborted.
