@@ -1,6 +1,6 @@
 Imports dcmNET
 
-''' <summary>The program's jobs through MainForm1, as the application framework shows it.</summary>
+''' <summary>What the program does through MainForm1, as the application framework shows it.</summary>
 Public Class ProgramTests
     Implements IDisposable
 
