@@ -15,7 +15,7 @@ Partial Public Class F_CrageDicom
     Dim PNAMEr As String
     Dim PKNAMEr As String
     Dim PSEXr As String
-    Dim Pbirshdayr As String
+    Dim Pbirthdayr As String
     Dim Study_UIDr As String
     Dim Series_UIDr As String
     Dim 検査日r As String
@@ -115,12 +115,12 @@ Partial Public Class F_CrageDicom
         End Set
     End Property
 
-    Public Property Pbirshdayp() As String
+    Public Property Pbirthdayp() As String
         Get
-            Return Pbirshdayr
+            Return Pbirthdayr
         End Get
         Set(ByVal value As String)
-            Pbirshdayr = value
+            Pbirthdayr = value
         End Set
     End Property
 
@@ -357,7 +357,7 @@ Partial Public Class F_CrageDicom
         ' character set written to (0008,0005).
         Newobj.AddElement(New DicomElement(16, 16, "PN", SetStripname2))
         Newobj.AddElement(New DicomElement(16, 32, "LO", PIDr))
-        Newobj.AddElement(New DicomElement(16, 48, "DA", Pbirshdayr))
+        Newobj.AddElement(New DicomElement(16, 48, "DA", Pbirthdayr))
         Newobj.AddElement(New DicomElement(16, 64, "CS", PSEXr))
         Newobj.AddElement(New DicomElement(16, 4112, "AS", AGEr))
         Newobj.AddElement(New DicomElement(32, 13, "UI", Study_UIDr))

@@ -478,7 +478,7 @@ Public Class MainForm1
         Pu_FrmSraps.PNAMEp = pname.Text
         Pu_FrmSraps.PKNAMEp = 漢字氏名.Text
         Pu_FrmSraps.PIDp = ID1
-        Pu_FrmSraps.Pbirshdayp = Ag
+        Pu_FrmSraps.Pbirthdayp = Ag
         Pu_FrmSraps.PSEXp = PSEX1
         Pu_FrmSraps.AGEp = 年齢
         Pu_FrmSraps.Study_UIDp = pubStudy_UID
