@@ -538,12 +538,10 @@ Public Class dntMwmScu
                         End If
                     Catch ex As Exception
                         m_Active_LastCatchMessage = ex.Message
-                        If m_pInfoMaster.m_A_Associate IsNot Nothing Then
-                            m_pInfoMaster.m_A_Associate = Nothing
-                        End If
                         AssociateOpen = RC_NG_ASSOCIATE
                     End Try
-                    ' A failed association is dropped, so that AssociateOpen can be tried again.
+                    ' A failed association, including one that threw, is dropped, so that
+                    ' AssociateOpen can be tried again.
                     If AssociateOpen <> RC_OK Then
                         m_pInfoMaster.m_A_Associate = Nothing
                     End If
